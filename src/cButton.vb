@@ -42,7 +42,20 @@ Public Class cButton
     ''' Runs on every Paint as well as on direct calls after each state or caption change.
     ''' </summary>
     Private Sub DrawButton() Handles Me.Paint
-        
+        ' Before the control has a handle (as in the constructor) there is nothing to draw on yet;
+        ' the first Paint draws it.
+        If Not IsHandleCreated Then Return
+        Dim topColor As Color = Color.White, bottomColor As Color = Color.Silver
+        If isMouseDown Then
+            topColor = Color.DarkGray : bottomColor = Color.WhiteSmoke
+        ElseIf isMouseOver Then
+            bottomColor = Color.LightSkyBlue
+        End If
+        Using g As Graphics = CreateGraphics(), face As New LinearGradientBrush(ClientRectangle, topColor, bottomColor, LinearGradientMode.Vertical)
+            g.FillRectangle(face, ClientRectangle)
+            g.DrawRectangle(Pens.DimGray, 0, 0, Width - 1, Height - 1)
+            TextRenderer.DrawText(g, mCaption, Font, ClientRectangle, ForeColor, TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)
+        End Using
     End Sub
 
     Sub New()
