@@ -16,12 +16,12 @@ Public Class cButton
         End Set
     End Property
 
-    Private Sub cCommandButton_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub cButton_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         isMouseDown = True
         DrawButton()
     End Sub
 
-    Private Sub cCommandButton_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+    Private Sub cButton_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         isMouseDown = False
         ' Refresh repaints at once, which raises Paint and so runs DrawButton through its Handles
         ' clause.
