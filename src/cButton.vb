@@ -10,7 +10,6 @@ Public Class cButton
             Return mCaption
         End Get
         Set(ByVal value As String)
-            ' Nothing is stored as given, and every set redraws immediately.
             mCaption = value
             DrawButton()
         End Set
